@@ -1,6 +1,6 @@
 Option Strict Off
 Option Explicit On
-Imports Chelsea.StaticChelsea
+Imports Elletra.StaticElletra
 Namespace cViewCLASS
 Public Class clsConnect
 Inherits clsCViewDoc

@@ -1,5 +1,5 @@
 using System;
-using Chelsea;
+using StaticChelsea = Elletra.StaticElletra;
 using Microsoft.VisualBasic;
 using System.Xml;
 namespace cViewCLASS
