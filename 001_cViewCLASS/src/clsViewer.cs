@@ -59,7 +59,7 @@ namespace cViewCLASS
 		/// </summary>
 		public void ParseTags()
 		{
-			XmlNode xmlMain = xmlDoc.SelectSingleNode("ViewerSettingsDoc");
+			XmlNode xmlMain = xmlDoc.SelectSingleNode("ViewerSettingsDoc/ViewerSettings");
 			if (xmlMain == null)
 			{
 				return;
@@ -68,7 +68,7 @@ namespace cViewCLASS
 			foreach (XmlNode tempNode_loopVariable in xmlMain.ChildNodes)
 			{
 				tempNode = tempNode_loopVariable;
-				string switchVar = tempNode.Name;
+				string switchVar = "<" + tempNode.Name + ">";
 				
 				if (switchVar == "<Viewer-State>")
 				{
