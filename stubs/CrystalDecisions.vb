@@ -11,17 +11,17 @@ End Enum
 
 Public Class ConnectionInfo
     Public ServerName, DatabaseName, UserID, Password As String
+
+    Friend Function Copy() As ConnectionInfo
+        Return CType(MemberwiseClone(), ConnectionInfo)
+    End Function
 End Class
 
 Public Class TableLogOnInfo
     Public ConnectionInfo As New ConnectionInfo
 
     Friend Function Copy() As TableLogOnInfo
-        Dim info As New TableLogOnInfo
-        With ConnectionInfo
-            info.ConnectionInfo = New ConnectionInfo With {.ServerName = .ServerName, .DatabaseName = .DatabaseName, .UserID = .UserID, .Password = .Password}
-        End With
-        Return info
+        Return New TableLogOnInfo With {.ConnectionInfo = ConnectionInfo.Copy()}
     End Function
 End Class
 End Namespace
