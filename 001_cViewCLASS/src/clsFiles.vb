@@ -310,6 +310,7 @@ Inherits clsCViewDoc
             xDelNode = xParent.RemoveChild(xMyNode)
         End If
         ' When no maps remain the file is deleted rather than saved empty.
+        GetList()
         If Count() = 0 Then
             RemoveFile(xmlFile)
         Else
