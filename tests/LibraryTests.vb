@@ -1,15 +1,6 @@
 ' The library's jobs (JOBS.md 5 to 14), through its classes as a caller uses them, on files in a temp folder.
 Public Class LibraryTests
-    Private Dir As String
-
-    <SetUp> Public Sub MakeFolder()
-        Dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-        Directory.CreateDirectory(Dir)
-    End Sub
-
-    <TearDown> Public Sub RemoveFolder()
-        Directory.Delete(Dir, True)
-    End Sub
+    Inherits TempFolder
 
     <Test> Public Sub ConnectStoresEncryptedPasswordsAndAddsABlankEntryForAnUnknownConnection()
         Dim sFile As String = Path.Combine(Dir, "Connect.xml")

@@ -1,15 +1,6 @@
 ' The program's jobs (JOBS.md 1 to 4), through its own classes; MsgBox paths are left to a person at the screen.
 Public Class ProgramTests
-    Private Dir As String
-
-    <SetUp> Public Sub MakeFolder()
-        Dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-        Directory.CreateDirectory(Dir)
-    End Sub
-
-    <TearDown> Public Sub RemoveFolder()
-        Directory.Delete(Dir, True)
-    End Sub
+    Inherits TempFolder
 
     <Test> Public Sub LicenseIsExpiredWhenMissingAndInvalidWhenItsCodeFailsTheCheck()
         Dim sFile As String = Path.Combine(Dir, "License.xml")
