@@ -149,6 +149,15 @@ Public Class LibraryTests
         Dim watch As FileSystemWatcher = CType(GetType(clsTrigger).GetField("_TriggerWatch", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(trig), FileSystemWatcher)
         Assert.AreEqual({Dir, "go.txt"}, {watch.Path, watch.Filter})
         Assert.IsTrue(watch.EnableRaisingEvents)
+        trig.TriggerActionCount = 1
+        trig.TriggerActionType = {"Write Event"}
+        File.WriteAllText(trig.TriggerFilepath, "")
+        Dim fired As Reflection.FieldInfo = GetType(clsTrigger).GetField("ActionNumber", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        For i As Integer = 1 To 50
+            If CInt(fired.GetValue(trig)) = 1 Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.AreEqual(1, fired.GetValue(trig), "the trigger ran through its actions when the file was created")
         trig.StopTrigger()
         Assert.IsFalse(watch.EnableRaisingEvents Or trig.TriggerEnabled)
     End Sub

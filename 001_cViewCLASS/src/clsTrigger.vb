@@ -22,7 +22,7 @@ Public Class clsTrigger
         ' TriggerFilepath must be a full file path whose folder exists when Path is set.
         TriggerWatch.Filter = IO.Path.GetFileName(TriggerFilepath)
         TriggerWatch.Path = IO.Path.GetDirectoryName(TriggerFilepath)
-        TriggerWatch.NotifyFilter = IO.NotifyFilters.CreationTime
+        TriggerWatch.NotifyFilter = IO.NotifyFilters.FileName Or IO.NotifyFilters.CreationTime
         TriggerWatch.EnableRaisingEvents = True
     End Sub
 
