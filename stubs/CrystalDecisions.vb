@@ -61,6 +61,7 @@ Public Class ReportDefinition
 End Class
 
 Public Class ReportDocument
+    Inherits System.ComponentModel.Component
     Public ReadOnly Database As New Database
     Public ReadOnly ReportDefinition As New ReportDefinition
     Public FileName As String = ""

@@ -8,6 +8,7 @@ Partial Class frmCrystal
             If Not (components Is Nothing) Then
                 components.Dispose()
             End If
+            crDoc.Dispose()
         End If
         MyBase.Dispose(disposing)
     End Sub

@@ -21,8 +21,9 @@ Public Class frmCrystal
 
         sAppName = System.Diagnostics.FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly.Location).FileName
 
-        ' A new document and connection set on each call keep nothing from a previously opened
-        ' report.
+        ' The previous document is released, and a new document and connection set on each call
+        ' keep nothing from a previously opened report.
+        crDoc.Dispose()
         crDoc = New CrystalDecisions.CrystalReports.Engine.ReportDocument()
         xmlConnect = New cViewCLASS.clsConnect()
         ' Only Connect.xml in the data folder is read here; the xmlFile redirect followed in Main
