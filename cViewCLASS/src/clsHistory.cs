@@ -29,7 +29,6 @@ namespace cViewCLASS
 		{
 			XmlNode parentNode;
 			XmlNode xmlNode;
-			XmlNode historyNode;
 			XmlNode xmlRoot = xmlDoc.SelectSingleNode("ViewerHistoryDoc");
 			XmlNodeList xmlNodeList = xmlDoc.GetElementsByTagName("Viewer-History");
 			
@@ -40,9 +39,8 @@ namespace cViewCLASS
 			}
 			// A file is matched on its exact text, so the same path written in another case or
 			// form is added as a second entry.
-			foreach (XmlNode historyNode_loopVariable in xmlNodeList)
+			foreach (XmlNode historyNode in xmlNodeList)
 			{
-				historyNode = historyNode_loopVariable;
 				if (historyNode.InnerText == FileName)
 				{
 					// Entry found - update date and return
@@ -81,7 +79,7 @@ namespace cViewCLASS
 		/// </summary>
 		public void ScanHistoryNode(int cIndex)
 		{
-			string sTest;
+			string sDate;
 			XmlNode xmlTempNode = xmlHistoryList[cIndex];
 			// Fields are reset before the scan, so an entry whose date is missing or unparsable
 			// reads as today.
@@ -90,24 +88,22 @@ namespace cViewCLASS
 			{
 				return;
 			}
-			XmlNode tempNode;
-			foreach (XmlNode tempNode_loopVariable in xmlTempNode.ChildNodes)
+			foreach (XmlNode tempNode in xmlTempNode.ChildNodes)
 			{
-				tempNode = tempNode_loopVariable;
-				string switchVar = tempNode.Name;
+				string sName = tempNode.Name;
 				
-				if (switchVar == "Viewer-History")
+				if (sName == "Viewer-History")
 				{
 					
 					HistoryEntry = tempNode.InnerText;
 				}
-				else if (switchVar == "Viewer-HistoryDate")
+				else if (sName == "Viewer-HistoryDate")
 				{
 					
-					sTest = tempNode.InnerText;
-					if (Information.IsDate(sTest) == true)
+					sDate = tempNode.InnerText;
+					if (Information.IsDate(sDate))
 					{
-						HistoryEntryDate = Convert.ToDateTime(sTest);
+						HistoryEntryDate = Convert.ToDateTime(sDate);
 					}
 				}
 			}

@@ -64,98 +64,96 @@ namespace cViewCLASS
 			{
 				return;
 			}
-			XmlNode tempNode;
-			foreach (XmlNode tempNode_loopVariable in xmlMain.ChildNodes)
+			foreach (XmlNode tempNode in xmlMain.ChildNodes)
 			{
-				tempNode = tempNode_loopVariable;
-				string switchVar = "<" + tempNode.Name + ">";
+				string sTag = "<" + tempNode.Name + ">";
 				
-				if (switchVar == "<Viewer-State>")
+				if (sTag == "<Viewer-State>")
 				{
 					
 					sState = tempNode.InnerText;
 				}
-				else if (switchVar == "<Viewer-Top>")
+				else if (sTag == "<Viewer-Top>")
 				{
 					
 					lTop = Convert.ToInt64(tempNode.InnerText);
 				}
-				else if (switchVar == "<Viewer-Left>")
+				else if (sTag == "<Viewer-Left>")
 				{
 					
 					lLeft = Convert.ToInt64(tempNode.InnerText);
 				}
-				else if (switchVar == "<Viewer-Width>")
+				else if (sTag == "<Viewer-Width>")
 				{
 					
 					lWidth = Convert.ToInt64(tempNode.InnerText);
 				}
-				else if (switchVar == "<Viewer-Height>")
+				else if (sTag == "<Viewer-Height>")
 				{
 					
 					lHeight = Convert.ToInt64(tempNode.InnerText);
 				}
-				else if (switchVar == "<Viewer-Col>")
+				else if (sTag == "<Viewer-Col>")
 				{
 					
 					lCol0 = Convert.ToInt64(tempNode.InnerText);
 				}
-				else if (switchVar == "<Viewer-Col1>")
+				else if (sTag == "<Viewer-Col1>")
 				{
 					
 					lCol1 = Convert.ToInt64(tempNode.InnerText);
 				}
-				else if (switchVar == "<Viewer-Col2>")
+				else if (sTag == "<Viewer-Col2>")
 				{
 					
 					lCol2 = Convert.ToInt64(tempNode.InnerText);
 				}
-				else if (switchVar == "<Viewer-Col3>")
+				else if (sTag == "<Viewer-Col3>")
 				{
 					
 					lCol3 = Convert.ToInt64(tempNode.InnerText);
 				}
-				else if (switchVar == "<Viewer-Col4>")
+				else if (sTag == "<Viewer-Col4>")
 				{
 					
 					lCol4 = Convert.ToInt64(tempNode.InnerText);
 				}
-				else if (switchVar == "<Viewer-Col5>")
+				else if (sTag == "<Viewer-Col5>")
 				{
 					
 					lCol5 = Convert.ToInt64(tempNode.InnerText);
 				}
-				else if (switchVar == "<Viewer-ColDate>")
+				else if (sTag == "<Viewer-ColDate>")
 				{
 					
 					lColDate = Convert.ToInt64(tempNode.InnerText);
 				}
-				else if (switchVar == "<Viewer-ColDesc>")
+				else if (sTag == "<Viewer-ColDesc>")
 				{
 					
 					lColDesc = Convert.ToInt64(tempNode.InnerText);
 				}
-				else if (switchVar == "<Viewer-ColFile>")
+				else if (sTag == "<Viewer-ColFile>")
 				{
 					
 					lColFile = Convert.ToInt64(tempNode.InnerText);
 				}
-				else if (switchVar == "<Viewer-ColDest>")
+				else if (sTag == "<Viewer-ColDest>")
 				{
 					
 					lColDest = Convert.ToInt64(tempNode.InnerText);
 				}
-				else if (switchVar == "<Viewer-ColRun>")
+				else if (sTag == "<Viewer-ColRun>")
 				{
 					
 					lColRun = Convert.ToInt64(tempNode.InnerText);
 				}
-				else if (switchVar == "<Viewer-Option>")
+				else if (sTag == "<Viewer-Option>")
 				{
 					
 					sOption = tempNode.InnerText;
 				}
-				else if (switchVar == "<InstanceFolder>")
+				else if (sTag == "<InstanceFolder>")
 				{
 					
 					// An empty folder element keeps the default instead of clearing it.
@@ -164,7 +162,7 @@ namespace cViewCLASS
 						InstanceFolder = tempNode.InnerText;
 					}
 				}
-				else if (switchVar == "<SortCol>")
+				else if (sTag == "<SortCol>")
 				{
 					
 					SortCol = tempNode.InnerText;
