@@ -21,8 +21,6 @@ Module CVMain
 
     Public Sub Main()
         Dim sArg As String
-        Dim sAppName As String
-        Dim sVersion As String
 
         Dim sExe As String
         Dim xmlLicense As clsLicense
@@ -48,8 +46,6 @@ Module CVMain
             SaveAppKey("cView12.Net", sExe)
 
             AppDir = Path.GetDirectoryName(Application.ExecutablePath)
-            sAppName = Path.GetFileName(sExe)
-            sVersion = System.Diagnostics.FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly.Location).FileVersion
 
 
             ' where do we find our xml files?

@@ -15,11 +15,8 @@ Public Class frmCrystal
     End Sub
 
     Sub Process(ByVal sRpt As String)
-        Dim sAppName As String
         Dim sConnect As String
         'load connector file
-
-        sAppName = System.Diagnostics.FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly.Location).FileName
 
         ' The previous document is released, and a new document and connection set on each call
         ' keep nothing from a previously opened report.
@@ -55,7 +52,6 @@ Public Class frmCrystal
         Dim reportObject As CrystalDecisions.CrystalReports.Engine.ReportObject
         Dim subreportObject As CrystalDecisions.CrystalReports.Engine.SubreportObject
         Dim subreportDocument As CrystalDecisions.CrystalReports.Engine.ReportDocument
-        Dim iSub As Integer = 0
 
         Dim LogInfo As CrystalDecisions.Shared.TableLogOnInfo
         Dim Table As CrystalDecisions.CrystalReports.Engine.Table
@@ -77,7 +73,6 @@ Public Class frmCrystal
 
         For Each reportObject In crDoc.ReportDefinition.ReportObjects
             If reportObject.Kind = CrystalDecisions.Shared.ReportObjectKind.SubreportObject Then
-                iSub = iSub + 1
                 ' A failure on one subreport is swallowed so the remaining subreports still get
                 ' their logons.
                 Try

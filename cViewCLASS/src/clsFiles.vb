@@ -120,7 +120,7 @@ Inherits clsCViewDoc
         AddXMLElement(xmlDoc, xmlConnect, "ConnectPassword", Encrypt(ConnectPassword, Encryption))
     End Sub
     Sub RemoveNode(ByVal iNode As Integer, ByVal cServer As String, ByVal cDB As String)
-        Dim xParent, xMyNode, xChildNode, xDelNode As Xml.XmlNode
+        Dim xParent, xMyNode As Xml.XmlNode
         Dim server, db As String
         xParent = xmlDoc.SelectSingleNode("ConnectionDoc")
         ' iNode counts every child of ConnectionDoc, including the Connection_Settings element
@@ -132,7 +132,7 @@ Inherits clsCViewDoc
             ' Removes only when the server and database match exactly, case included. The file is
             ' not saved here.
             If server = cServer And db = cDB Then
-                xDelNode = xParent.RemoveChild(xMyNode)
+                xParent.RemoveChild(xMyNode)
             End If
         End If
     End Sub
@@ -302,12 +302,12 @@ Inherits clsCViewDoc
     End Function
 
     Sub RemoveNode(ByVal iNode As Integer)
-        Dim xParent, xMyNode, xChildNode, xDelNode As XML.XmlNode
+        Dim xParent, xMyNode As XML.XmlNode
         xParent = xmlDoc.SelectSingleNode("TableMappingDoc")
         ' iNode counts every child of TableMappingDoc.
         If iNode >= 0 And iNode < xParent.ChildNodes.Count Then
             xMyNode = xParent.ChildNodes(iNode)
-            xDelNode = xParent.RemoveChild(xMyNode)
+            xParent.RemoveChild(xMyNode)
         End If
         ' When no maps remain the file is deleted rather than saved empty.
         GetList()
