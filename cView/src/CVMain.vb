@@ -95,7 +95,7 @@ Module CVMain
                     If Not sArg = "" Then
                         ' Command() returns the whole command line, so stripping every quote turns
                         ' a quoted path containing spaces into a plain path.
-                        sArg = sArg.Replace(Chr(34), "")
+                        sArg = sArg.Replace(ControlChars.Quote, "")
                         fMain.ProcessFile(sArg, True)
                     End If
                     ' With no form passed to Run, the message loop outlives fMain and stops only
