@@ -1,4 +1,4 @@
-' The library's jobs (JOBS.md 5 to 14), through its classes as a caller uses them, on files in a temp folder.
+' The library's classes as a caller uses them, on files in a temp folder.
 Public Class LibraryTests
     Inherits TempFolder
 

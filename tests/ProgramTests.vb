@@ -1,4 +1,4 @@
-' The program's jobs (JOBS.md 1 to 4), through its own classes; MsgBox paths are left to a person at the screen.
+' The program's licence check, activation, main window and report viewing, through its own classes; MsgBox paths are left to a person at the screen.
 Public Class ProgramTests
     Inherits TempFolder
 
